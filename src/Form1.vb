@@ -116,7 +116,7 @@ Public Class Form1
     ''' Runs one search round. Replies are collected until Timout fires one interval later.
     ''' </summary>
     Private Sub Searching()
-        Dim IPv4 As System.Net.IPAddress = System.Net.IPAddress.Parse("255.255.255.255")
+        Dim IPv4 As System.Net.IPAddress = System.Net.IPAddress.Parse(System.Configuration.ConfigurationManager.AppSettings("BroadcastAddress"))
         Dim UDPRemoteEndpoint As System.Net.IPEndPoint = New System.Net.IPEndPoint(IPv4, 9999)
         Dim UDPSender As System.Net.Sockets.Socket
         Dim BytesBuffer() As Byte = System.Text.Encoding.ASCII.GetBytes("IS_IT_LANVEREX_SERVER")
