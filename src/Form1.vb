@@ -92,9 +92,9 @@ Public Class Form1
 
     Private Sub Ausgabe()
 
-        ' The grid is rebuilt only when this round's count differs from the last rebuild. Each
-        ' round counts from zero, so a round that finds 3 servers after a round of 3 leaves the
-        ' old rows, uptime text included, unchanged.
+        ' The grid is rebuilt only when this round's count differs from the last rebuild. A round
+        ' with the same count writes its servers into the existing rows instead, so changed uptimes
+        ' and replaced servers show while the scroll position stays.
         If Foundservers <> LastFound Then
             DataGridView.Rows.Clear()
 
@@ -105,6 +105,11 @@ Public Class Form1
 
             ' Sorting after all rows are added puts them in hostname order whatever order the
             ' replies arrived in. The Servers table itself stays in arrival order.
+            DataGridView.Sort(DataGridView.Columns("Hostname"), System.ComponentModel.ListSortDirection.Ascending)
+        Else
+            For i As Integer = 0 To Foundservers - 1
+                DataGridView.Rows(i).SetValues(Servers(0, i), Servers(1, i), Servers(2, i), Servers(3, i), Servers(4, i))
+            Next
             DataGridView.Sort(DataGridView.Columns("Hostname"), System.ComponentModel.ListSortDirection.Ascending)
         End If
 
@@ -138,6 +143,7 @@ Public Class Form1
         Catch ex As Net.Sockets.SocketException
             'Zwecks Hintergrundsuche keine Fehlermeldung ausgeben
         End Try
+        UDPSender.Close()
 
         'Timer aktivieren. Ablaufen des Timers beendet den BackgroundWorker
         Timout.Enabled = True
@@ -366,8 +372,9 @@ Public Class Form1
 
     Private Sub DataGridView_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellClick
 
-        ' Any column whose value starts with "http" qualifies, not only the link column.
-        If Mid(DataGridView.CurrentCell.Value, 1, 4) = "http" Then
+        ' Any column whose value starts with "http" qualifies, not only the link column. A click on
+        ' a column header (row -1) leaves the current cell, which may be Nothing, alone.
+        If e.RowIndex >= 0 AndAlso Mid(DataGridView.CurrentCell.Value, 1, 4) = "http" Then
             Dim Link As Uri = Nothing
             ' The value is opened with the default handler only if it parses as an absolute http
             ' or https URI.

@@ -23,22 +23,29 @@ Public Class Form1Tests
     End Function
 
     ''' <summary>
+    ''' Answers a query waiting at the server with the replies.
+    ''' </summary>
+    Private Shared Sub Answer(ByVal Server As Net.Sockets.UdpClient, ByVal Replies() As String)
+        If Server.Available > 0 Then
+            Dim Sender As New Net.IPEndPoint(Net.IPAddress.Any, 0)
+            Server.Receive(Sender)
+            ' Gives the worker time to bind port 9998.
+            Threading.Thread.Sleep(200)
+            For Each Reply As String In Replies
+                Dim Bytes() As Byte = Text.Encoding.ASCII.GetBytes(Reply)
+                Server.Send(Bytes, Bytes.Length, New Net.IPEndPoint(Sender.Address, 9998))
+            Next
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Opens a form and answers its search rounds with the replies until its grid shows rows.
     ''' </summary>
     Private Shared Function SearchWith(ByVal ParamArray Replies() As String) As Form1
         Using Server As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 9999))
             Dim Form As Form1 = NewForm()
             Pump(Function()
-                     If Server.Available > 0 Then
-                         Dim Sender As New Net.IPEndPoint(Net.IPAddress.Any, 0)
-                         Server.Receive(Sender)
-                         ' Gives the worker time to bind port 9998.
-                         Threading.Thread.Sleep(200)
-                         For Each Reply As String In Replies
-                             Dim Bytes() As Byte = Text.Encoding.ASCII.GetBytes(Reply)
-                             Server.Send(Bytes, Bytes.Length, New Net.IPEndPoint(Sender.Address, 9998))
-                         Next
-                     End If
+                     Answer(Server, Replies)
                      Return Form.DataGridView.Rows.Count > 0
                  End Function)
             Return Form
@@ -82,6 +89,15 @@ Public Class Form1Tests
         Assert.Equal({"00d 00h 00m 59s", "01d 02h 03m 05s"}, Cells(Form, 3))
         Assert.Equal({"1", "3"}, Cells(Form, 4))
         Assert.Equal("2 Server gefunden...", Form.ToolStripStatusLabel1.Text)
+        ' A later round with as many servers shows its own servers and uptimes.
+        Using Server As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 9999))
+            Pump(Function()
+                     Answer(Server, {"x:zeta.lan:10.0.0.9/24:93790:3:SSL", "x:beta:192.168.1.6/24:60:2:HTTP"})
+                     Return Cells(Form, 0).Contains("beta")
+                 End Function)
+        End Using
+        Assert.Equal({"beta", "zeta.lan"}, Cells(Form, 0))
+        Assert.Equal({"00d 00h 01m 00s", "01d 02h 03m 10s"}, Cells(Form, 3))
         Finish(Form)
     End Sub
 
@@ -116,8 +132,13 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ClickingALinkCellOpensIt()
-        Dim Form As Form1 = SearchWith("x:alpha:192.168.1.5/24:59:1:HTTP")
         Dim OnCellClick As Reflection.MethodInfo = GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        ' A column header click on the still empty grid opens nothing. This Mono raises no click
+        ' for headers, so the event goes to the form's handler as .NET raises it, with row -1.
+        Dim Empty As Form1 = NewForm()
+        GetType(Form1).GetMethod("DataGridView_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Empty, {Empty.DataGridView, New DataGridViewCellEventArgs(0, -1)})
+        Finish(Empty)
+        Dim Form As Form1 = SearchWith("x:alpha:192.168.1.5/24:59:1:HTTP")
         Form.DataGridView.CurrentCell = Form.DataGridView.Rows(0).Cells(0)
         OnCellClick.Invoke(Form.DataGridView, {New DataGridViewCellEventArgs(0, 0)})
         ' No browser opens on this Mono, so Process.Start throws: proof that the link reached it.
