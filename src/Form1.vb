@@ -102,16 +102,15 @@ Public Class Form1
                 Dim newRow = New String() {Servers(0, i), Servers(1, i), Servers(2, i), Servers(3, i), Servers(4, i)}
                 DataGridView.Rows.Add(newRow)
             Next
-
-            ' Sorting after all rows are added puts them in hostname order whatever order the
-            ' replies arrived in. The Servers table itself stays in arrival order.
-            DataGridView.Sort(DataGridView.Columns("Hostname"), System.ComponentModel.ListSortDirection.Ascending)
         Else
             For i As Integer = 0 To Foundservers - 1
                 DataGridView.Rows(i).SetValues(Servers(0, i), Servers(1, i), Servers(2, i), Servers(3, i), Servers(4, i))
             Next
-            DataGridView.Sort(DataGridView.Columns("Hostname"), System.ComponentModel.ListSortDirection.Ascending)
         End If
+
+        ' Sorting after all rows are written puts them in hostname order whatever order the
+        ' replies arrived in. The Servers table itself stays in arrival order.
+        DataGridView.Sort(DataGridView.Columns("Hostname"), System.ComponentModel.ListSortDirection.Ascending)
 
         LastFound = Foundservers
 
