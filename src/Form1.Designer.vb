@@ -29,8 +29,8 @@ Partial Class Form1
         Me.BeendenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.StopToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.InfoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.InfoToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.WebseiteToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.InfoToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.BackgroundWorker1 = New System.ComponentModel.BackgroundWorker()
         Me.Timout = New System.Windows.Forms.Timer(Me.components)
         Me.DataGridView = New System.Windows.Forms.DataGridView()
@@ -72,22 +72,22 @@ Partial Class Form1
         '
         'InfoToolStripMenuItem
         '
-        Me.InfoToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.InfoToolStripMenuItem1, Me.WebseiteToolStripMenuItem})
+        Me.InfoToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.WebseiteToolStripMenuItem, Me.InfoToolStripMenuItem1})
         Me.InfoToolStripMenuItem.Name = "InfoToolStripMenuItem"
         Me.InfoToolStripMenuItem.Size = New System.Drawing.Size(40, 20)
         Me.InfoToolStripMenuItem.Text = "&Info"
-        '
-        'InfoToolStripMenuItem1
-        '
-        Me.InfoToolStripMenuItem1.Name = "InfoToolStripMenuItem1"
-        Me.InfoToolStripMenuItem1.Size = New System.Drawing.Size(122, 22)
-        Me.InfoToolStripMenuItem1.Text = "&Webseite"
         '
         'WebseiteToolStripMenuItem
         '
         Me.WebseiteToolStripMenuItem.Name = "WebseiteToolStripMenuItem"
         Me.WebseiteToolStripMenuItem.Size = New System.Drawing.Size(122, 22)
-        Me.WebseiteToolStripMenuItem.Text = "&Info"
+        Me.WebseiteToolStripMenuItem.Text = "&Webseite"
+        '
+        'InfoToolStripMenuItem1
+        '
+        Me.InfoToolStripMenuItem1.Name = "InfoToolStripMenuItem1"
+        Me.InfoToolStripMenuItem1.Size = New System.Drawing.Size(122, 22)
+        Me.InfoToolStripMenuItem1.Text = "&Info"
         '
         'BackgroundWorker1
         '
@@ -167,8 +167,8 @@ Partial Class Form1
     Friend WithEvents StopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
-    Friend WithEvents InfoToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents WebseiteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InfoToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Searcher As System.Windows.Forms.Timer
 
 End Class

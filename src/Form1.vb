@@ -384,17 +384,16 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Handles the entry captioned Info in the designer. It shows the version box.
+    ''' Shows the version box.
     ''' </summary>
-    Private Sub WebseiteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WebseiteToolStripMenuItem.Click
+    Private Sub InfoToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InfoToolStripMenuItem1.Click
         MessageBox.Show("Lanverex® Search Tool" & vbCrLf & vbCrLf & "Version 1.0" & vbCrLf & "Build 2019-06-03" & vbCrLf & vbCrLf & "Programmed by Jan Beispiel", "Info", MessageBoxButtons.OK)
     End Sub
 
     ''' <summary>
-    ''' Handles the entry captioned Webseite in the designer. It opens the maker's web page with the
-    ''' default handler.
+    ''' Opens the maker's web page with the default handler.
     ''' </summary>
-    Private Sub InfoToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InfoToolStripMenuItem1.Click
+    Private Sub WebseiteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WebseiteToolStripMenuItem.Click
         System.Diagnostics.Process.Start("https://www.lanverex.example")
 
     End Sub

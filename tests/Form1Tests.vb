@@ -165,7 +165,7 @@ Public Class Form1Tests
                                     Next
                                 End Sub
         Closer.Start()
-        Form.WebseiteToolStripMenuItem.PerformClick()
+        Form.InfoToolStripMenuItem1.PerformClick()
         Assert.Equal("Info", Caption)
         Assert.Contains("Version 1.0", Message)
         Finish(Form)
@@ -175,7 +175,7 @@ Public Class Form1Tests
     Public Sub WebseiteOpensTheMakersPage()
         Dim Form As Form1 = NewForm()
         ' No browser opens on this Mono, so Process.Start throws: proof that the page reached it.
-        Dim Thrown As ComponentModel.Win32Exception = Assert.Throws(Of ComponentModel.Win32Exception)(Sub() Form.InfoToolStripMenuItem1.PerformClick())
+        Dim Thrown As ComponentModel.Win32Exception = Assert.Throws(Of ComponentModel.Win32Exception)(Sub() Form.WebseiteToolStripMenuItem.PerformClick())
         Assert.Contains(Thrown.StackTrace.Split(ChrW(10)), Function(Line) Line.Contains("Process.Start"))
         Finish(Form)
     End Sub
