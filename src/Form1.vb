@@ -25,7 +25,7 @@ Public Class Form1
     ''' </summary>
     Private LastFound As Short = 0
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeendenToolStripMenuItem.Click
+    Private Sub BeendenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeendenToolStripMenuItem.Click
         Application.Exit()
     End Sub
 
@@ -327,7 +327,7 @@ Public Class Form1
     ''' Handles the Timout tick and ends the round. The worker sees the cancel request at its next
     ''' loop check, while Ausgabe shows what was collected up to now.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timout.Tick
+    Private Sub Timout_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timout.Tick
 
         'Background-Prozess 
         BackgroundWorker1.CancelAsync()
@@ -343,7 +343,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Searcher.Tick
+    Private Sub Searcher_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Searcher.Tick
         Foundservers = 0
         ' A fresh empty table keeps the new round's duplicate scan from matching last round's
         ' entries.
