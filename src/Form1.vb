@@ -213,7 +213,7 @@ Public Class Form1
             Dim DaysInt, HoursInt, MinutesInt, SecondsInt As Long
 
             'Hinzugefügte Server
-            Dim Hostname, IP, IPAddr, UptimeText, ID As String
+            Dim Hostname, IPAddr, ID As String
             Dim DoubleFlag As Short = 0
 
             ' Field 0 is not used. The fields read are 1 hostname, 2 address text, 3 uptime
@@ -274,18 +274,14 @@ Public Class Form1
 
             'Doppelter Eintrag prüfen
             Hostname = RemoteCommand(1)
-            ' The link, not the raw address, goes into slot field 1. That is the column the
-            ' duplicate scan compares.
-            IP = Hyperlink
             IPAddr = RemoteCommand(2)
-            UptimeText = Uptime
             ID = RemoteCommand(4)
 
             ' The scan covers all 255 slots. An entry counts as a duplicate only when both ID and
             ' link match, so the same ID with a different link becomes a new row.
             For i As Integer = 0 To 254 Step 1
                 If ID = Servers(4, i) Then
-                    If IP = Servers(1, i) Then
+                    If Hyperlink = Servers(1, i) Then
                         DoubleFlag = DoubleFlag + 1
                         Exit For
                     End If
@@ -297,9 +293,9 @@ Public Class Form1
                 ' Reached only for a new entry while a slot is free. Once all 255 slots are
                 ' filled, further servers in the round are ignored.
                 Servers(0, Foundservers) = Hostname
-                Servers(1, Foundservers) = IP
+                Servers(1, Foundservers) = Hyperlink
                 Servers(2, Foundservers) = IPAddr
-                Servers(3, Foundservers) = UptimeText
+                Servers(3, Foundservers) = Uptime
                 Servers(4, Foundservers) = ID
 
                 Foundservers = Foundservers + 1
